@@ -231,7 +231,7 @@ Public Class Form1
     End Sub
     Private Function GetMyInetIP() As String  'Public IP (through NAT)
         Dim nodeVal As String = ""
-        Dim MyGetUri As String = "http://www.showmyip.com/xml"
+        Dim MyGetUri As String = My.Settings.MyGetUri
         Dim MyWebRequest As System.Net.HttpWebRequest = CType(System.Net.HttpWebRequest.Create(MyGetUri), System.Net.HttpWebRequest)
         Dim WebResponse As System.Net.HttpWebResponse = CType(MyWebRequest.GetResponse(), System.Net.HttpWebResponse)
         Dim XMLreader As New Xml.XmlTextReader(WebResponse.GetResponseStream())

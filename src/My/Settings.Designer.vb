@@ -43,6 +43,15 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://www.showmyip.com/xml")>  _
+        Public ReadOnly Property MyGetUri() As String
+            Get
+                Return CType(Me("MyGetUri"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
