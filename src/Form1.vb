@@ -19,6 +19,7 @@ Public Class Form1
     Private alIgnoredUsers As New ArrayList  'Ignored People.
     Private TimeLoggedIn As Date  'Used to track time online.
     Private AFKMsg As String
+    Private XMLMon As XMLMonitor  'Shows incoming packets when started with /xml.
 
     Public Delegate Sub lstPeopleModifyDelegate(ByVal Action As String, ByVal Param As String, ByVal ToolTip As String)
     Dim lstPeopleDelegate As New lstPeopleModifyDelegate(AddressOf lstPeopleModify)
@@ -87,8 +88,10 @@ Public Class Form1
             If Not System.IO.File.Exists(".\LorveRenSettings.xml") Then
                 MsgBox("This program won't work until it has been configured with the Settings screen. Click OK to exit the program.", MsgBoxStyle.Critical)
                 Application.Exit()
+                Exit Sub
             End If
         End If
+        If My.Application.CommandLineArgs.Contains("/xml") Then XMLMon = New XMLMonitor() : XMLMon.Show()
         EnableControls(False)
         txtChat.SelectionHangingIndent = 25
         LoadSettings()
@@ -285,6 +288,7 @@ Public Class Form1
     Private Sub ProcessIncoming(ByVal state As Object)
         'Handles incoming UDP messages.
         Dim inm As IncomingMsg = CType(state, IncomingMsg)
+        If XMLMon IsNot Nothing Then XMLMon.DisplayXML(inm.Msg)
         Dim ru As RoomUser
         ru.IP = inm.IP
         Dim sr As New IO.StringReader(inm.Msg)
@@ -332,6 +336,7 @@ Public Class Form1
                             .MoveToAttribute("Status")
                             If .Value.StartsWith("Successful") Then EnableControls(True) : TimeLoggedIn = Now() : Timer1Start()
                             ToChatWindow("*** Login Status: " & .Value)
+                            If .Value.StartsWith("Successful") AndAlso FavRoom <> "" Then JoinRoom(FavRoom)
                             If My.Application.Info.Version.ToString.Trim <> ClientVersion Then
                                 Dim msg As MsgBoxMsg
                                 msg.msg = "A new version of ValbeRen Chat Client is available for download." & vbCrLf & vbCrLf & _
@@ -761,8 +766,10 @@ Public Class Form1
         If e.KeyCode = Keys.Enter AndAlso Not (e.Shift) Then btnSend.PerformClick()
     End Sub
     Private Sub txtChat_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkClickedEventArgs) Handles txtChat.LinkClicked
+        Dim target As Uri = Nothing
         Try
-            Process.Start(e.LinkText)
+            If Not PrivateChat.TryGetLinkUri(e.LinkText, target) Then Throw New UriFormatException(e.LinkText)
+            OpenLink(target.AbsoluteUri)
         Catch ex As Exception
             Dim msg As MsgBoxMsg
             msg.msg = "Evidently, that wasn't a valid link."
@@ -864,7 +871,7 @@ Public Class Form1
             .Title = "Save Transcript"
             If .ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
             Dim sw As New System.IO.StreamWriter(.FileName())
-            sw.Write(Me.txtChat.Text.Replace(vbLf, vbCrLf))
+            sw.Write(Me.txtChat.Text.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf))  'Mono's text already holds CR LF
             sw.Close()
         End With
         Dim msg As MsgBoxMsg

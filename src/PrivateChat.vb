@@ -137,6 +137,11 @@ Public Class PrivateChat
 
     End Sub
 
+    Private Sub PrivateChat_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        ' A closed window can't take messages: the next one from this user opens a new window.
+        PrivateChats.Remove(Me)
+    End Sub
+
     Private Sub MsgToChatWindow(ByVal rmUsr As RoomUser, ByVal msg As String)
         ' Formats a room msg for the chat window
 
@@ -209,14 +214,14 @@ Public Class PrivateChat
         End If
 
         Try
-            Process.Start(target.AbsoluteUri)
+            OpenLink(target.AbsoluteUri)
         Catch ex As Exception
             MsgBox(ex.Message & vbCrLf & vbCrLf & "Evidently, that wasn't a valid link.", MsgBoxStyle.Exclamation)
         End Try
 
     End Sub
 
-    Private Shared Function TryGetLinkUri(ByVal link As String, ByRef target As Uri) As Boolean
+    Friend Shared Function TryGetLinkUri(ByVal link As String, ByRef target As Uri) As Boolean
         If String.IsNullOrEmpty(link) Then Return False
         If Not Uri.TryCreate(link, UriKind.Absolute, target) Then
             If Not link.StartsWith("www.", StringComparison.OrdinalIgnoreCase) OrElse _

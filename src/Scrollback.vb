@@ -30,7 +30,7 @@ Public Class Scrollback
         End If
 
         Try
-            Process.Start(target.AbsoluteUri)
+            OpenLink(target.AbsoluteUri)
         Catch ex As Exception
             MsgBox(ex.Message & vbCrLf & vbCrLf & "Evidently, that wasn't a valid link.", MsgBoxStyle.Exclamation)
         End Try

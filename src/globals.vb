@@ -219,6 +219,15 @@ Module globals
         Return strWriter.ToString()
     End Function
 
+    Public Sub OpenLink(ByVal link As String)
+        'Mono's shell execute never hands a link to the desktop's opener, so it is called here directly.
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            Process.Start("xdg-open", """" & link & """")
+        Else
+            Process.Start(link)
+        End If
+    End Sub
+
     Public Sub WindowFlash(ByVal hwnd As Integer)
 
         Dim fwi As FLASHWINFO
