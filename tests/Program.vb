@@ -2,7 +2,9 @@ Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Reflection
+Imports System.Text
 Imports System.Threading
+Imports System.Xml
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -18,14 +20,16 @@ Friend Module Program
     Public Folder As String
     Private Seen As New List(Of Form)
 
-    ''' <summary>Starts the program in a new working folder holding settings (none when Nothing).</summary>
-    Public Sub Run(ByVal settings As String, ByVal steps As Action(Of Form1), Optional ByVal args As String() = Nothing)
-        Folder = Path.Combine(Path.GetTempPath(), "LorveRen-" & Guid.NewGuid().ToString("N"))
+    ''' <summary>Starts the program in a working folder (a new one unless given) holding settings (none when Nothing).</summary>
+    Public Sub Run(ByVal settings As String, ByVal steps As Action(Of Form1), Optional ByVal args As String() = Nothing, Optional ByVal inFolder As String = Nothing)
+        Folder = If(inFolder, Path.Combine(Path.GetTempPath(), "LorveRen-" & Guid.NewGuid().ToString("N")))
         Directory.CreateDirectory(Folder)
         Environment.CurrentDirectory = Folder
         If settings IsNot Nothing Then File.WriteAllText(Path.Combine(Folder, "LorveRenSettings.xml"), settings)
         Messages.Clear()
-        Seen.Clear()
+        ' A new process starts with the globals module at its defaults.
+        MessageTimestampsOn = False : ShowUserIDs = False : PlaySounds = False
+        MyFont = Nothing : MyFontColor = Color.Empty : MyBgColor = Color.Empty
         Dim failure As Exception = Nothing
         Dim started As Boolean = False
         Dim ui As New Thread(
@@ -34,16 +38,28 @@ Friend Module Program
                 Dim answerer As New Windows.Forms.Timer With {.Interval = 100}
                 Dim starter As New Windows.Forms.Timer With {.Interval = 100}
                 AddHandler answerer.Tick, AddressOf AnswerDialogs
+                ' The steps start once Form1_Load is over and the window is shown; My.Forms.Form1 is the
+                ' instance that MyApplication.OnCreateMainForm makes the main form.
+                Dim main As Form1 = My.Forms.Form1
+                Dim shown As Boolean = False
+                AddHandler main.Shown, Sub() shown = True
                 AddHandler starter.Tick,
                     Sub()
-                        Dim main As Form1 = Application.OpenForms.OfType(Of Form1)().FirstOrDefault()
-                        If started OrElse main Is Nothing OrElse Not main.Visible Then Exit Sub
+                        If started OrElse Not shown Then Exit Sub
                         started = True
                         Try
                             steps(main)
                         Catch ex As Exception
                             failure = ex
                         End Try
+                        If main.IsDisposed Then Exit Sub  ' the steps ended the program
+                        ' Message boxes the steps set off are read and closed before the program ends.
+                        Pump(0.3)
+                        WaitFor(Function() Not Application.OpenForms.Cast(Of Form)().Any(Function(x) x.GetType().Name = "MessageBoxForm"), 5)
+                        ' The program's process would end here with all its windows; in the test they are closed.
+                        For Each other As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                            If other IsNot main AndAlso Not other.InvokeRequired Then other.Close()
+                        Next
                         main.Close()
                     End Sub
                 answerer.Start()
@@ -51,10 +67,21 @@ Friend Module Program
                 My.Application.Run(If(args, New String() {}))
                 answerer.Stop()
                 starter.Stop()
+                For Each other As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                    other.Dispose()  ' the next test must not find them
+                Next
             End Sub)
         ui.SetApartmentState(ApartmentState.STA)
         ui.Start()
         If Not ui.Join(TimeSpan.FromSeconds(90)) Then Throw New TimeoutException("The program did not end.")
+        Answers.Clear()
+        ' The program's process would end here; what it still had in flight (its own LeaveRoom coming
+        ' back to a closed window) shows message boxes on other threads, which are closed unread.
+        Thread.Sleep(300)
+        For Each other As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            Seen.Add(other)
+            other.BeginInvoke(New MethodInvoker(AddressOf other.Close))
+        Next
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 
@@ -68,7 +95,14 @@ Friend Module Program
             ElseIf f.Modal AndAlso Answers.Count > 0 Then
                 Seen.Add(f)
                 Dim answer As Action(Of Form) = Answers.Dequeue()
-                f.BeginInvoke(New MethodInvoker(Sub() answer(f)))
+                f.BeginInvoke(New MethodInvoker(Sub()
+                                                    Try
+                                                        answer(f)
+                                                    Catch ex As Exception
+                                                        Messages.Add("The test's answer failed: " & ex.ToString())
+                                                        f.Close()
+                                                    End Try
+                                                End Sub))
             End If
         Next
     End Sub
@@ -84,12 +118,42 @@ Friend Module Program
         Return True
     End Function
 
-    ''' <summary>Answers an InputBox with the text given.</summary>
+    ''' <summary>Pumps the program's messages for a while (for what must not happen).</summary>
+    Public Sub Pump(Optional ByVal seconds As Double = 1)
+        WaitFor(Function() False, seconds)
+    End Sub
+
+    ''' <summary>Answers the next InputBox with the text given.</summary>
     Public Sub Type(ByVal text As String)
         Answers.Enqueue(Sub(f)
                             f.Controls.OfType(Of TextBox)().First().Text = text
                             f.AcceptButton.PerformClick()
                         End Sub)
+    End Sub
+
+    ''' <summary>Answers the next dialog with OK after the given change.</summary>
+    Public Sub Accept(ByVal change As Action(Of Form))
+        Answers.Enqueue(Sub(f)
+                            change(f)
+                            f.DialogResult = DialogResult.OK
+                        End Sub)
+    End Sub
+
+    Public Function ChatShows(ByVal f As Form1, ByVal text As String) As Boolean
+        Return WaitFor(Function() f.txtChat.Text.Contains(text))
+    End Function
+
+    Public Function IconOf(ByVal f As Form1, ByVal nick As String) As String
+        Return If(f.lstPeople.Items.ContainsKey(nick), f.lstPeople.Items(nick).ImageKey, Nothing)
+    End Function
+
+    ''' <summary>Logs on with settings that auto-join the room, where the peer already is.</summary>
+    Public Sub Enter(ByVal f As Form1, ByVal server As StandIn, ByVal peer As Peer, ByVal room As String)
+        peer.Send(server.UdpPort, "JoinRoom", "RoomName=""" & room & """")
+        Assert.NotNull(peer.Receive("RoomJoined"))
+        f.tsbLogon.PerformClick()
+        Assert.NotNull(peer.Receive("JoinRoom"))  ' the client greets each member the server listed
+        Assert.True(WaitFor(Function() IconOf(f, peer.Uid) = "Green.gif" AndAlso IconOf(f, "alice") = "Green.gif"))
     End Sub
 
     Public Function FreePort() As Integer
@@ -100,7 +164,7 @@ Friend Module Program
     End Function
 
     Public Function SettingsXml(ByVal serverPort As Integer, ByVal myPort As Integer, ByVal uid As String,
-                             Optional ByVal pwd As String = "secret", Optional ByVal room As String = "") As String
+                                Optional ByVal pwd As String = "secret", Optional ByVal room As String = "") As String
         Return "<LorveRen><ServerSettings><ServerIP>127.0.0.1</ServerIP><ServerPort>" & serverPort & "</ServerPort></ServerSettings>" &
                "<ClientSettings><MyPort>" & myPort & "</MyPort></ClientSettings>" &
                "<UserInfo><MyUID>" & uid & "</MyUID><MyNick>" & uid & "</MyNick>" & If(pwd = "", "", "<MyPwd>" & pwd & "</MyPwd>") & "</UserInfo>" &
@@ -109,7 +173,7 @@ Friend Module Program
 
 End Module
 
-''' <summary>The stand-in chat server from stubs/, started for one test class; My.Settings points the client's IP lookup at it.</summary>
+''' <summary>The stand-in chat server from stubs/; My.Settings points the client's IP lookup at it.</summary>
 Public Class StandIn
     Implements IDisposable
 
@@ -118,7 +182,11 @@ Public Class StandIn
     Private ReadOnly Server As Process
 
     Public Sub New()
-        Dim info As New ProcessStartInfo("mono", String.Format("ChatServer.exe {0} {1} ""{2}""", UdpPort, HttpPort, My.Application.Info.Version))
+        Me.New(My.Application.Info.Version.ToString())
+    End Sub
+
+    Friend Sub New(ByVal clientVersion As String)
+        Dim info As New ProcessStartInfo("mono", String.Format("ChatServer.exe {0} {1} ""{2}""", UdpPort, HttpPort, clientVersion))
         info.WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory
         info.UseShellExecute = False
         info.RedirectStandardOutput = True
@@ -129,6 +197,48 @@ Public Class StandIn
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Server.Kill()
+    End Sub
+
+End Class
+
+''' <summary>The other user in the room, played by the test over UDP on 127.0.0.1.</summary>
+Public Class Peer
+    Implements IDisposable
+
+    Public ReadOnly Uid As String
+    Public ReadOnly Port As Integer
+    Private ReadOnly Udp As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
+
+    Public Sub New(ByVal uid As String)
+        Me.Uid = uid
+        Port = CType(Udp.Client.LocalEndPoint, IPEndPoint).Port
+    End Sub
+
+    ''' <summary>Sends a packet as CreatePacket writes it: the type's element with UID, Port and Nick, then any Message.</summary>
+    Public Sub Send(ByVal toPort As Integer, ByVal type As String, Optional ByVal attributes As String = "", Optional ByVal message As String = Nothing)
+        Dim xml As String = String.Format("<?xml version=""1.0""?><ValbeRenChatPacket><{0} UID=""{1}"" Port=""{2}"" Nick=""{1}"" {3} />{4}</ValbeRenChatPacket>",
+                                          type, Uid, Port, attributes, If(message Is Nothing, "", "<Message>" & message & "</Message>"))
+        Dim bytes As Byte() = Encoding.ASCII.GetBytes(xml)
+        Udp.Send(bytes, bytes.Length, "127.0.0.1", toPort)
+    End Sub
+
+    ''' <summary>Waits, pumping the program, for a packet holding the element named; other packets are passed over.</summary>
+    Public Function Receive(ByVal type As String, Optional ByVal seconds As Double = 10) As XmlDocument
+        Dim doc As XmlDocument = Nothing
+        WaitFor(Function()
+                    Do While Udp.Available > 0
+                        Dim from As New IPEndPoint(IPAddress.Any, 0)
+                        Dim d As New XmlDocument()
+                        d.LoadXml(Encoding.ASCII.GetString(Udp.Receive(from)))
+                        If d.GetElementsByTagName(type).Count > 0 Then doc = d : Return True
+                    Loop
+                    Return False
+                End Function, seconds)
+        Return doc
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Udp.Close()
     End Sub
 
 End Class

@@ -1,3 +1,6 @@
+Imports System.IO
+
+''' <summary>Start, settings, status bar, About and the XML monitor.</summary>
 Public Class StartTests
     Implements IClassFixture(Of StandIn)
 
@@ -14,7 +17,47 @@ Public Class StartTests
             Sub(f)
                 Assert.Equal(CStr(port), f.lblMyPort.Text)
                 Assert.EndsWith(" / 127.0.0.1", f.lblMyIP.Text)
-                Assert.Equal({}, Messages)
+                Assert.Empty(Messages)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FirstStartWithoutSettingsAsksThenExitsWhenCancelled()
+        Dim stepsRan As Boolean = False
+        Answers.Enqueue(Sub(d) CType(d, Settings).Cancel_Button.PerformClick())
+        Run(Nothing, Sub(f) stepsRan = True)
+        Assert.False(stepsRan)
+        Assert.Equal({"This program won't work until it has been configured with the Settings screen. Click OK to exit the program."}, Messages)
+    End Sub
+
+    <Fact>
+    Public Sub MissingSettingsAreEachReported()
+        Run("<LorveRen><ServerSettings><ServerIP>127.0.0.1</ServerIP></ServerSettings></LorveRen>", Sub(f) Pump(0.5))
+        Assert.Equal({"You need to configure the UDP Port for the Chat Server.",
+                      "You need to configure the UDP Port for this Chat Client.",
+                      "You need to configure your User Name."}, Messages)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsDialogShowsAndSavesAndFormReloads()
+        Dim newPort As Integer = FreePort()
+        Run(SettingsXml(Server.UdpPort, FreePort(), "alice"),
+            Sub(f)
+                Dim shown As String = Nothing
+                Accept(Sub(d)
+                           Dim s As Settings = CType(d, Settings)
+                           shown = s.txtServerAddress.Text & " " & s.txtServerPort.Text & " " & s.txtUserName.Text & " " & s.txtUserPwd.Text
+                           s.txtClientPort.Text = CStr(newPort)
+                           s.chkAutoJoin.Checked = True
+                           s.txtFavRoom.Text = "Den"
+                           s.OK_Button.PerformClick()
+                       End Sub)
+                f.itmSettings.PerformClick()
+                Assert.Equal("127.0.0.1 " & Server.UdpPort & " alice secret", shown)
+                Assert.Equal(CStr(newPort), f.lblMyPort.Text)
+                Dim saved As String = File.ReadAllText(Path.Combine(Folder, "LorveRenSettings.xml"))
+                Assert.Contains("<MyPort>" & newPort & "</MyPort>", saved)
+                Assert.Contains("<RoomName>Den</RoomName>", saved)
             End Sub)
     End Sub
 
@@ -30,6 +73,18 @@ Public Class StartTests
                 f.itmAbout.PerformClick()
                 Assert.Equal("Version " & My.Application.Info.Version.ToString(), about.LabelVersion.Text)
             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub XmlMonitorShowsEachIncomingPacketWithItsTime()
+        Run(SettingsXml(Server.UdpPort, FreePort(), "alice"),
+            Sub(f)
+                Dim monitor As XMLMonitor = Application.OpenForms.OfType(Of XMLMonitor)().Single()
+                f.itmTstSvrConn.PerformClick()
+                Assert.True(WaitFor(Function() monitor.txtXML.Text.Contains("<Pong Nick=""ValbeRenChatServer""")))
+                Assert.Matches("\*\*\* \(.+\) \*\*\*", monitor.txtXML.Text)
+                Assert.True(WaitFor(Function() Messages.Count = 1))
+            End Sub, {"/xml"})
     End Sub
 
 End Class

@@ -83,7 +83,7 @@ Module ChatServer
                 ElseIf p.GetAttribute("PWD") = "" Then
                     status = "Refused: a password is needed."
                 Else
-                    Track(p, ip)
+                    Track(p, ip).Room = ""  ' a new logon starts outside any room
                 End If
                 Send(ip, port, "<LoginStatus" & Attr("Status", status) & Attr("ClientVersion", ClientVersion) & " />" &
                      "<LoginMessage><Message>" & SecurityElement.Escape(Greeting) & "</Message></LoginMessage>")
