@@ -8,6 +8,18 @@ Public Class LogonTests
         Me.Server = server
     End Sub
 
+    Private Shared Function LogonAndAskForRooms(ByVal f As Form1) As RoomList
+        f.tsbLogon.PerformClick()
+        Assert.True(WaitFor(Function() f.tsbJoinChatRoom.Enabled))
+        f.tsbJoinChatRoom.PerformClick()
+        Dim list As RoomList = Nothing
+        Assert.True(WaitFor(Function()
+                                list = Application.OpenForms.OfType(Of RoomList)().FirstOrDefault()
+                                Return list IsNot Nothing
+                            End Function))
+        Return list
+    End Function
+
     <Fact>
     Public Sub TestServerConnectionReportsTheServer()
         Run(SettingsXml(Server.UdpPort, FreePort(), "alice"),
@@ -98,14 +110,7 @@ Public Class LogonTests
             peer.Send(Server.UdpPort, "JoinRoom", "RoomName=""Cellar""")
             Run(SettingsXml(Server.UdpPort, FreePort(), "alice"),
                 Sub(f)
-                    f.tsbLogon.PerformClick()
-                    Assert.True(WaitFor(Function() f.tsbJoinChatRoom.Enabled))
-                    f.tsbJoinChatRoom.PerformClick()
-                    Dim list As RoomList = Nothing
-                    Assert.True(WaitFor(Function()
-                                            list = Application.OpenForms.OfType(Of RoomList)().FirstOrDefault()
-                                            Return list IsNot Nothing
-                                        End Function))
+                    Dim list As RoomList = LogonAndAskForRooms(f)
                     list.lstRooms.SelectedItem = "Cellar"
                     list.btnJoin.PerformClick()
                     Assert.True(WaitFor(Function() f.Text = "ValbeRen Chat Client - Cellar" AndAlso IconOf(f, "bob") = "Green.gif"))
@@ -119,14 +124,7 @@ Public Class LogonTests
         Using empty As New StandIn()
             Run(SettingsXml(empty.UdpPort, FreePort(), "alice"),
                 Sub(f)
-                    f.tsbLogon.PerformClick()
-                    Assert.True(WaitFor(Function() f.tsbJoinChatRoom.Enabled))
-                    f.tsbJoinChatRoom.PerformClick()
-                    Dim list As RoomList = Nothing
-                    Assert.True(WaitFor(Function()
-                                            list = Application.OpenForms.OfType(Of RoomList)().FirstOrDefault()
-                                            Return list IsNot Nothing
-                                        End Function))
+                    Dim list As RoomList = LogonAndAskForRooms(f)
                     Assert.False(list.btnJoin.Visible)
                     Assert.Equal("Try creating a room and wait for someone to show up.", list.lblMsg.Text)
                 End Sub)
