@@ -78,9 +78,7 @@ Module ChatServer
         Select Case p.Name
             Case "Login"
                 Dim status As String = "Successful login. Welcome, " & p.GetAttribute("Nick") & "."
-                If p.GetAttribute("UID") = "" Then
-                    status = "Refused: a user name is needed."
-                ElseIf p.GetAttribute("PWD") = "" Then
+                If p.GetAttribute("PWD") = "" Then
                     status = "Refused: a password is needed."
                 Else
                     Track(p, ip).Room = ""  ' a new logon starts outside any room
