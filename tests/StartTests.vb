@@ -24,9 +24,17 @@ Public Class StartTests
     <Fact>
     Public Sub FirstStartWithoutSettingsAsksThenExitsWhenCancelled()
         Dim stepsRan As Boolean = False
+        Dim printed As New StringWriter()  ' Mono prints what Form1_Load throws, and goes on
+        Dim console As TextWriter = System.Console.Out
+        System.Console.SetOut(printed)
         Answers.Enqueue(Sub(d) CType(d, Settings).Cancel_Button.PerformClick())
-        Run(Nothing, Sub(f) stepsRan = True)
+        Try
+            Run(Nothing, Sub(f) stepsRan = True)
+        Finally
+            System.Console.SetOut(console)
+        End Try
         Assert.False(stepsRan)
+        Assert.Equal("", printed.ToString())
         Assert.Equal({"This program won't work until it has been configured with the Settings screen. Click OK to exit the program."}, Messages)
     End Sub
 
