@@ -134,9 +134,9 @@ Public Class Form1
                         Case "ServerIP"
                             ServerIP = GetIpFromHostName(.ReadInnerXml())
                         Case "ServerPort"
-                            ServerPort = CInt(.ReadInnerXml())
+                            ServerPort = Val(.ReadInnerXml())
                         Case "MyPort"
-                            MyPort = CInt(.ReadInnerXml())
+                            MyPort = Val(.ReadInnerXml())
                         Case "MyUID"
                             MyUID = .ReadInnerXml()
                         Case "MyNick"
@@ -291,6 +291,7 @@ Public Class Form1
         If XMLMon IsNot Nothing Then XMLMon.DisplayXML(inm.Msg)
         Dim ru As RoomUser
         ru.IP = inm.IP
+        Dim JoinFavRoom As Boolean = False
         Dim sr As New IO.StringReader(inm.Msg)
         Dim xr As New Xml.XmlTextReader(sr)
         With xr
@@ -336,7 +337,7 @@ Public Class Form1
                             .MoveToAttribute("Status")
                             If .Value.StartsWith("Successful") Then EnableControls(True) : TimeLoggedIn = Now() : Timer1Start()
                             ToChatWindow("*** Login Status: " & .Value)
-                            If .Value.StartsWith("Successful") AndAlso FavRoom <> "" Then JoinRoom(FavRoom)
+                            JoinFavRoom = .Value.StartsWith("Successful") AndAlso FavRoom <> ""  'joined once the login packet is read
                             If My.Application.Info.Version.ToString.Trim <> ClientVersion Then
                                 Dim msg As MsgBoxMsg
                                 msg.msg = "A new version of ValbeRen Chat Client is available for download." & vbCrLf & vbCrLf & _
@@ -467,6 +468,7 @@ Public Class Form1
             .Close()
         End With
         sr.Close()
+        If JoinFavRoom Then JoinRoom(FavRoom)
     End Sub
     Private Function RoomUserExists(ByVal ru As RoomUser) As Boolean
         'Return whether ru exists in alRoomUser.

@@ -139,6 +139,7 @@ Public Class LogonTests
                     Enter(f, Server, peer, "Porch")
                     Assert.Equal("ValbeRen Chat Client - Porch", f.Text)
                     Assert.True(ChatShows(f, "=====JOINED CHAT ROOM ""Porch""====="))
+                    Assert.Matches("^\*\*\* Login Status: Successful[^\n]*\n+Welcome to the ValbeRen chat server\.\n+=====JOINED", f.txtChat.Text.Replace(vbCr, ""))
                 End Sub)
         End Using
     End Sub

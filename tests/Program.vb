@@ -32,6 +32,7 @@ Friend Module Program
         MyFont = Nothing : MyFontColor = Color.Empty : MyBgColor = Color.Empty
         Dim failure As Exception = Nothing
         Dim started As Boolean = False
+        Dim idle As Integer = Busy()
         Dim ui As New Thread(
             Sub()
                 ' Two timers: Mono does not fire a timer again while its Tick runs, and the steps run in one.
@@ -70,20 +71,37 @@ Friend Module Program
                 For Each other As Form In Application.OpenForms.Cast(Of Form)().ToList()
                     other.Dispose()  ' the next test must not find them
                 Next
+                ' The program's process would end here with what it still has in flight; in the test that
+                ' goes on (its own LeaveRoom coming back to its closed window waits on this thread, then
+                ' shows message boxes on others). So this thread goes on pumping until the program is back
+                ' in the room no more and the thread pool has been as idle as before the start for a while,
+                ' and closes such message boxes unread, so that the next test sees none of them.
+                Dim room As FieldInfo = GetType(Form1).GetField("alRoomUser", BindingFlags.NonPublic Or BindingFlags.Instance)
+                Dim deadline As Date = Now.AddSeconds(30)
+                Dim quiet As Date = Now
+                Do While Now < deadline AndAlso (Now < quiet.AddSeconds(0.3) OrElse CType(room.GetValue(main), ArrayList).ToArray().Any(Function(ru) ru.UID = MyUID))
+                    If Busy() > idle Then quiet = Now
+                    For Each other As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                        If Not Seen.Contains(other) Then Seen.Add(other) : other.BeginInvoke(New MethodInvoker(AddressOf other.Close))
+                    Next
+                    Application.DoEvents()
+                    Thread.Sleep(20)
+                Loop
             End Sub)
         ui.SetApartmentState(ApartmentState.STA)
         ui.Start()
         If Not ui.Join(TimeSpan.FromSeconds(90)) Then Throw New TimeoutException("The program did not end.")
         Answers.Clear()
-        ' The program's process would end here; what it still had in flight (its own LeaveRoom coming
-        ' back to a closed window) shows message boxes on other threads, which are closed unread.
-        Thread.Sleep(300)
-        For Each other As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            Seen.Add(other)
-            other.BeginInvoke(New MethodInvoker(AddressOf other.Close))
-        Next
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
+
+    ''' <summary>Thread-pool threads at work.</summary>
+    Private Function Busy() As Integer
+        Dim available, maximum, ports As Integer
+        ThreadPool.GetAvailableThreads(available, ports)
+        ThreadPool.GetMaxThreads(maximum, ports)
+        Return maximum - available
+    End Function
 
     Private Sub AnswerDialogs()
         For Each f As Form In New List(Of Form)(Application.OpenForms.Cast(Of Form)())

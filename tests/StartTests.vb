@@ -40,7 +40,10 @@ Public Class StartTests
 
     <Fact>
     Public Sub MissingSettingsAreEachReported()
-        Run("<LorveRen><ServerSettings><ServerIP>127.0.0.1</ServerIP></ServerSettings></LorveRen>", Sub(f) Pump(0.5))
+        Dim ran As Boolean = False
+        ' The ports as the Settings dialog writes them when left empty.
+        Run("<LorveRen><ServerSettings><ServerIP>127.0.0.1</ServerIP><ServerPort /></ServerSettings><ClientSettings><MyPort /></ClientSettings></LorveRen>", Sub(f) ran = True)
+        Assert.True(ran)
         Assert.Equal({"You need to configure the UDP Port for the Chat Server.",
                       "You need to configure the UDP Port for this Chat Client.",
                       "You need to configure your User Name."}, Messages)
