@@ -33,7 +33,7 @@ Friend Module Program
         Dim failure As Exception = Nothing
         Dim started As Boolean = False
         Dim idle As Integer = Busy()
-        Dim ui As New Thread(
+        Dim program As Action =
             Sub()
                 ' Two timers: Mono does not fire a timer again while its Tick runs, and the steps run in one.
                 Dim answerer As New Windows.Forms.Timer With {.Interval = 100}
@@ -87,7 +87,14 @@ Friend Module Program
                     Application.DoEvents()
                     Thread.Sleep(20)
                 Loop
-            End Sub)
+            End Sub
+        Dim ui As New Thread(Sub()
+                                 Try
+                                     program()
+                                 Catch ex As Exception
+                                     failure = ex  ' the program could not start (no display, say) or what it threw ended it
+                                 End Try
+                             End Sub)
         ui.SetApartmentState(ApartmentState.STA)
         ui.Start()
         If Not ui.Join(TimeSpan.FromSeconds(90)) Then Throw New TimeoutException("The program did not end.")
