@@ -99,6 +99,10 @@ Friend Module Program
         ui.Start()
         If Not ui.Join(TimeSpan.FromSeconds(90)) Then Throw New TimeoutException("The program did not end.")
         Answers.Clear()
+        ' A real process ends with the program; here what it left is collected now, while no window is at
+        ' work, as libgdiplus frees fonts on the finalizer thread unsafely beside another thread's drawing.
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 
