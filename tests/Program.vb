@@ -71,11 +71,10 @@ Friend Module Program
                 For Each other As Form In Application.OpenForms.Cast(Of Form)().ToList()
                     other.Dispose()  ' the next test must not find them
                 Next
-                ' The program's process would end here with what it still has in flight; in the test that
-                ' goes on (its own LeaveRoom coming back to its closed window waits on this thread, then
-                ' shows message boxes on others). So this thread goes on pumping until the program is back
-                ' in the room no more and the thread pool has been as idle as before the start for a while,
-                ' and closes such message boxes unread, so that the next test sees none of them.
+                ' A real process would end here with all it still has in flight. In the test that work goes on:
+                ' its own LeaveRoom comes back to the closed window, waits on this thread and then shows message
+                ' boxes on others. So this thread pumps until the program has left its room and the thread pool
+                ' has been as idle as before the start for a while, closing such boxes unread.
                 Dim room As FieldInfo = GetType(Form1).GetField("alRoomUser", BindingFlags.NonPublic Or BindingFlags.Instance)
                 Dim deadline As Date = Now.AddSeconds(30)
                 Dim quiet As Date = Now
