@@ -15,7 +15,7 @@ Public Class Form1
     Private ServerPort As Integer
     Private FavRoom As String
     Private tmpXml As String
-    Private alRoomUser As New ArrayList  'People in chat room.
+    Private alRoomUser As ArrayList = ArrayList.Synchronized(New ArrayList)  'People in chat room; changed on pool threads.
     Private alIgnoredUsers As New ArrayList  'Ignored People.
     Private TimeLoggedIn As Date  'Used to track time online.
     Private AFKMsg As String
@@ -23,27 +23,21 @@ Public Class Form1
 
     Public Delegate Sub lstPeopleModifyDelegate(ByVal Action As String, ByVal Param As String, ByVal ToolTip As String)
     Dim lstPeopleDelegate As New lstPeopleModifyDelegate(AddressOf lstPeopleModify)
-    Dim lstObject(2) As Object
 
     Public Delegate Sub SetWindowTitleDelegate(ByVal Title As String)
     Dim WindowTitleDelegate As New SetWindowTitleDelegate(AddressOf SetWindowTitle)
-    Dim TitleObject(0) As Object
 
     Public Delegate Sub ToChatWindowDelegate(ByVal msg As String)
     Dim ChatDelegate As New ToChatWindowDelegate(AddressOf ToChatWindow)
-    Dim ChatObject(0) As Object
 
     Public Delegate Sub EnableControlsDelegate(ByVal Online As Boolean)
     Dim ControlsDelegate As New EnableControlsDelegate(AddressOf EnableControls)
-    Dim ControlsObject(0) As Object
 
     Public Delegate Sub ShowRoomListWindowDelegate(ByVal RoomList As ArrayList)
     Dim RoomListWindowDelegate As New ShowRoomListWindowDelegate(AddressOf ShowRoomListWindow)
-    Dim RoomListObject(0) As Object
 
     Public Delegate Sub CreatePrivateWindowDelegate(ByVal InMsg As Object)
     Dim PrivateWindowDelegate As New CreatePrivateWindowDelegate(AddressOf CreatePrivateWindow)
-    Dim PrivateObject(0) As Object
 
     Public Delegate Sub Timer1StartDelegate()
     Dim Timer1Delegate As New Timer1StartDelegate(AddressOf Timer1Start)
@@ -53,33 +47,41 @@ Public Class Form1
         'e.g. LeaveRoom packet
         QueueMessage(msg, ServerIP, ServerPort)
         Dim ru As RoomUser
-        For Each ru In alRoomUser
-            QueueMessage(msg, ru.IP, ru.Port)
-        Next
+        SyncLock alRoomUser.SyncRoot
+            For Each ru In alRoomUser
+                QueueMessage(msg, ru.IP, ru.Port)
+            Next
+        End SyncLock
     End Sub
     Private Sub SendToClients(ByVal msg As String)
         'Send a message to all other users (no server, no loopback).
         Dim ru As RoomUser
-        For Each ru In alRoomUser
-            QueueMessage(msg, ru.IP, ru.Port)
-        Next
+        SyncLock alRoomUser.SyncRoot
+            For Each ru In alRoomUser
+                QueueMessage(msg, ru.IP, ru.Port)
+            Next
+        End SyncLock
     End Sub
     Private Sub PrivateMessage(ByVal msg As String, ByVal Nick As String)
         'Send message to only one user (some other user)
         Dim ru As RoomUser
-        For Each ru In alRoomUser
-            If ru.Nick = Nick Then
-                QueueMessage(msg, ru.IP, ru.Port)
-                Exit For
-            End If
-        Next
+        SyncLock alRoomUser.SyncRoot
+            For Each ru In alRoomUser
+                If ru.Nick = Nick Then
+                    QueueMessage(msg, ru.IP, ru.Port)
+                    Exit For
+                End If
+            Next
+        End SyncLock
     End Sub
     Private Sub PublicMessage(ByVal msg As String)
         'Send to everyone in the room
         Dim ru As RoomUser
-        For Each ru In alRoomUser
-            QueueMessage(msg, ru.IP, ru.Port)
-        Next
+        SyncLock alRoomUser.SyncRoot
+            For Each ru In alRoomUser
+                QueueMessage(msg, ru.IP, ru.Port)
+            Next
+        End SyncLock
     End Sub
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Show()
@@ -235,20 +237,24 @@ Public Class Form1
     Private Function GetMyInetIP() As String  'Public IP (through NAT)
         Dim nodeVal As String = ""
         Dim MyGetUri As String = My.Settings.MyGetUri
-        Dim MyWebRequest As System.Net.HttpWebRequest = CType(System.Net.HttpWebRequest.Create(MyGetUri), System.Net.HttpWebRequest)
-        Dim WebResponse As System.Net.HttpWebResponse = CType(MyWebRequest.GetResponse(), System.Net.HttpWebResponse)
-        Dim XMLreader As New Xml.XmlTextReader(WebResponse.GetResponseStream())
-        With XMLreader
-            .XmlResolver = Nothing
-            .WhitespaceHandling = Xml.WhitespaceHandling.None
-            Do While .Read()
-                If .IsStartElement And .Name = "ip" Then
-                    nodeVal = .ReadInnerXml()
-                    .Close()
-                    WebResponse.Close()
-                End If
-            Loop
-        End With
+        Try
+            Dim MyWebRequest As System.Net.HttpWebRequest = CType(System.Net.HttpWebRequest.Create(MyGetUri), System.Net.HttpWebRequest)
+            Dim WebResponse As System.Net.HttpWebResponse = CType(MyWebRequest.GetResponse(), System.Net.HttpWebResponse)
+            Dim XMLreader As New Xml.XmlTextReader(WebResponse.GetResponseStream())
+            With XMLreader
+                .XmlResolver = Nothing
+                .WhitespaceHandling = Xml.WhitespaceHandling.None
+                Do While .Read()
+                    If .IsStartElement And .Name = "ip" Then
+                        nodeVal = .ReadInnerXml()
+                        Exit Do
+                    End If
+                Loop
+                .Close()
+                WebResponse.Close()
+            End With
+        Catch ex As System.Net.WebException
+        End Try
         'return default if request failed
         If nodeVal = "" Then nodeVal = "Error"
         Return nodeVal
@@ -276,7 +282,7 @@ Public Class Form1
         Dim cl As Net.Sockets.UdpClient = s.cl
         Dim ep As Net.IPEndPoint = s.ep
         Dim im As IncomingMsg
-        im.Msg = System.Text.Encoding.ASCII.GetString(cl.EndReceive(ar, ep))
+        im.Msg = System.Text.Encoding.UTF8.GetString(cl.EndReceive(ar, ep))
         im.IP = ep.Address.ToString()
         Threading.ThreadPool.QueueUserWorkItem(AddressOf ProcessIncoming, im)
         cl.BeginReceive(AddressOf RcvCallback, s)  'Continue to get more data.
@@ -296,6 +302,7 @@ Public Class Form1
         Dim xr As New Xml.XmlTextReader(sr)
         With xr
             .XmlResolver = Nothing
+            .DtdProcessing = Xml.DtdProcessing.Ignore
             .WhitespaceHandling = Xml.WhitespaceHandling.None
             Dim keepgoing As Boolean = .Read()  'First node is <xml> element.
             Do While keepgoing
@@ -486,9 +493,8 @@ Public Class Form1
         For i As Integer = 0 To alRoomUser.Count - 1
             tmpRoomUser = alRoomUser(i)
             If tmpRoomUser.UID = ru.UID Then
-                alRoomUser.RemoveAt(i)
                 ru.LastCheckin = Now()
-                alRoomUser.Add(ru)
+                alRoomUser(i) = ru
                 If alIgnoredUsers.Contains(ru.Nick) Then
                     lstPeopleModify("Ignore", ru.Nick, ru.Nick & " is " & ADstatus)
                 Else
@@ -525,6 +531,7 @@ Public Class Form1
     Private Sub lstPeopleModify(ByVal Action As String, ByVal Param As String, ByVal ToolTip As String)
         'Handle lstPeople Add/Remove/Change items on thread other than creating thread.
         If lstPeople.InvokeRequired Then
+            Dim lstObject(2) As Object
             lstObject(0) = Action
             lstObject(1) = Param
             lstObject(2) = ToolTip
@@ -544,7 +551,7 @@ Public Class Form1
                     Else
                         lstPeople.Items.Item(Param).ImageKey = "Green.gif"
                     End If
-                    lstPeople.FindItemWithText(Param).ToolTipText = ToolTip
+                    lstPeople.Items.Item(Param).ToolTipText = ToolTip
                 Case "Remove"
                     lstPeople.Items.RemoveByKey(Param)
                 Case "Away"
@@ -553,19 +560,20 @@ Public Class Form1
                     Else
                         lstPeople.Items.Add(Param, Param, "Yellow.gif")
                     End If
-                    lstPeople.FindItemWithText(Param).ToolTipText = ToolTip
+                    lstPeople.Items.Item(Param).ToolTipText = ToolTip
                 Case "Ignore"
                     lstPeople.Items.Item(Param).ImageKey = "Red.gif"
-                    lstPeople.FindItemWithText(Param).ToolTipText = ToolTip
+                    lstPeople.Items.Item(Param).ToolTipText = ToolTip
                 Case "NoPing"
                     lstPeople.Items.Item(Param).ImageKey = "LightBlue.gif"
-                    lstPeople.FindItemWithText(Param).ToolTipText = ToolTip
+                    lstPeople.Items.Item(Param).ToolTipText = ToolTip
             End Select
         End If
     End Sub
     Private Sub SetWindowTitle(ByVal Title As String)
         'Set window text on a thread other than the form's creating thread.
         If Me.InvokeRequired Then
+            Dim TitleObject(0) As Object
             TitleObject(0) = Title
             Try
                 Me.Invoke(WindowTitleDelegate, TitleObject)
@@ -580,6 +588,7 @@ Public Class Form1
         'Avoid modifying the form, from a separate thread.
         If msg = "" Then Exit Sub
         If txtChat.InvokeRequired Then
+            Dim ChatObject(0) As Object
             ChatObject(0) = msg
             Try
                 txtChat.Invoke(ChatDelegate, ChatObject)
@@ -588,7 +597,7 @@ Public Class Form1
             End Try
         Else
             Try
-                txtChat.AppendText(msg.Replace("&amp;", "&").Replace("&lt;", "<").Replace("&gt;", ">"))
+                txtChat.AppendText(msg.Replace("&lt;", "<").Replace("&gt;", ">").Replace("&amp;", "&"))
                 txtChat.Select(txtChat.Text.Length, 0)
                 txtChat.ScrollToCaret()
                 If Me.Handle.ToInt32() <> GetForegroundWindow() Then  'Don't flash window if it is the foreground window.
@@ -694,6 +703,7 @@ Public Class Form1
     End Sub
     Private Sub EnableControls(ByVal Online As Boolean)
         If ToolStrip1.InvokeRequired Then
+            Dim ControlsObject(0) As Object
             ControlsObject(0) = Online
             Try
                 ToolStrip1.Invoke(ControlsDelegate, ControlsObject)
@@ -713,6 +723,7 @@ Public Class Form1
     End Sub
     Private Sub ShowRoomListWindow(ByVal RoomList As ArrayList)
         If Me.InvokeRequired Then
+            Dim RoomListObject(0) As Object
             RoomListObject(0) = RoomList
             Try
                 Me.Invoke(RoomListWindowDelegate, RoomListObject)
@@ -757,12 +768,14 @@ Public Class Form1
     End Sub
     Private Sub PingToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PingToolStripMenuItem.Click
         Dim ru As RoomUser
-        For Each ru In alRoomUser
-            If lstPeople.FindItemWithText(ru.Nick).Selected Then
-                QueueMessage(CreatePacket(PacketType.Ping, "", ""), ru.IP, ru.Port)
-                Exit For
-            End If
-        Next
+        SyncLock alRoomUser.SyncRoot
+            For Each ru In alRoomUser
+                If lstPeople.Items.Item(ru.Nick).Selected Then
+                    QueueMessage(CreatePacket(PacketType.Ping, "", ""), ru.IP, ru.Port)
+                    Exit For
+                End If
+            Next
+        End SyncLock
     End Sub
     Private Sub txtSend_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtSend.KeyUp
         If e.KeyCode = Keys.Enter AndAlso Not (e.Shift) Then btnSend.PerformClick()
@@ -815,10 +828,12 @@ Public Class Form1
     Private Function GetRoomUser(ByVal Nick As String) As RoomUser
         'Return RoomUser that is associated with Nick.
         Dim ru As RoomUser
-        For i As Integer = 0 To alRoomUser.Count - 1
-            ru = alRoomUser(i)
-            If ru.Nick = Nick Then Return (ru)
-        Next
+        SyncLock alRoomUser.SyncRoot
+            For i As Integer = 0 To alRoomUser.Count - 1
+                ru = alRoomUser(i)
+                If ru.Nick = Nick Then Return (ru)
+            Next
+        End SyncLock
     End Function
     Private Function GetPrivateChatWindow(ByVal Nick As String) As PrivateChat
         'Check for open Private Window. (May return nothing.)
@@ -832,6 +847,7 @@ Public Class Form1
     Private Sub CreatePrivateWindow(ByVal InMsg As Object)
         'Create a new Private Chat window for an incoming message.
         If Me.InvokeRequired Then
+            Dim PrivateObject(0) As Object
             PrivateObject(0) = InMsg
             Try
                 Me.Invoke(PrivateWindowDelegate, PrivateObject)

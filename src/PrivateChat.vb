@@ -7,12 +7,11 @@ Public Class PrivateChat
     Private ru As RoomUser
 
     ''' <summary>
-    ''' Lets ToChatWindow run itself again on the UI thread; the one-slot array carries the message
-    ''' as the Invoke argument.
+    ''' Lets ToChatWindow run itself again on the UI thread; a one-slot array of each call's own
+    ''' carries the message as the Invoke argument.
     ''' </summary>
     Delegate Sub ToChatWindowDelegate(ByVal msg As String)
     Private ChatDelegate As New ToChatWindowDelegate(AddressOf ToChatWindow)
-    Private ChatObject(0) As Object
 
     ''' <summary>
     ''' Opens an empty window for a known room user; replies go to that user's IP and port.
@@ -68,6 +67,7 @@ Public Class PrivateChat
 
         With reader
             .WhitespaceHandling = WhitespaceHandling.None
+            .DtdProcessing = DtdProcessing.Ignore
 
             tmpBool = .Read
             While tmpBool
@@ -87,7 +87,7 @@ Public Class PrivateChat
                             ' appear the last one wins, and the outer loop then ends.
                             While tmpBool
                                 If .IsStartElement And .Name = "Message" Then
-                                    Msg = .ReadInnerXml
+                                    Msg = .ReadString
                                 End If
                                 tmpBool = .Read
                             End While
@@ -112,6 +112,7 @@ Public Class PrivateChat
         ' Called from network threads too; Invoke is synchronous and runs this method again on the
         ' UI thread.
         If txtChat.InvokeRequired Then
+            Dim ChatObject(0) As Object
             ChatObject(0) = msg
             Try
                 txtChat.Invoke(ChatDelegate, ChatObject)

@@ -15,7 +15,6 @@ Public Class XMLMonitor
     'Declarations
     Public Delegate Sub ToXMLWindowDelegate(ByVal msg As String)
     Dim ChatDelegate As New ToXMLWindowDelegate(AddressOf ToXMLWindow)
-    Dim ChatObject(0) As Object
 
     Public Sub New()
         InitializeComponent()
@@ -50,6 +49,7 @@ Public Class XMLMonitor
         If msg = "" Then Exit Sub
 
         If txtXML.InvokeRequired Then
+            Dim ChatObject(0) As Object
             ChatObject(0) = msg
             Try
                 'Call this function again from the correct thread

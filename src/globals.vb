@@ -104,10 +104,14 @@ Module globals
         Dim MyUDPClient As New UdpClient()
 
 
-        Dim SendBytes As [Byte]() = System.Text.ASCIIEncoding.ASCII.GetBytes(myObj.Msg)
-        Dim ByteLength As Integer = myObj.Msg.Length
+        Dim SendBytes As [Byte]() = System.Text.Encoding.UTF8.GetBytes(myObj.Msg)
+        Dim ByteLength As Integer = SendBytes.Length
 
-        MyUDPClient.Send(SendBytes, ByteLength, myObj.IP, CType(myObj.Port, Integer))
+        Try
+            MyUDPClient.Send(SendBytes, ByteLength, myObj.IP, CType(myObj.Port, Integer))
+        Finally
+            MyUDPClient.Close()
+        End Try
 
     End Sub
 

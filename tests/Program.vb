@@ -246,7 +246,7 @@ Public Class Peer
     Public Sub Send(ByVal toPort As Integer, ByVal type As String, Optional ByVal attributes As String = "", Optional ByVal message As String = Nothing)
         Dim xml As String = String.Format("<?xml version=""1.0""?><ValbeRenChatPacket><{0} UID=""{1}"" Port=""{2}"" Nick=""{1}"" {3} />{4}</ValbeRenChatPacket>",
                                           type, Uid, Port, attributes, If(message Is Nothing, "", "<Message>" & message & "</Message>"))
-        Dim bytes As Byte() = Encoding.ASCII.GetBytes(xml)
+        Dim bytes As Byte() = Encoding.UTF8.GetBytes(xml)
         Udp.Send(bytes, bytes.Length, "127.0.0.1", toPort)
     End Sub
 
@@ -257,7 +257,7 @@ Public Class Peer
                     Do While Udp.Available > 0
                         Dim from As New IPEndPoint(IPAddress.Any, 0)
                         Dim d As New XmlDocument()
-                        d.LoadXml(Encoding.ASCII.GetString(Udp.Receive(from)))
+                        d.LoadXml(Encoding.UTF8.GetString(Udp.Receive(from)))
                         If d.GetElementsByTagName(type).Count > 0 Then doc = d : Return True
                     Loop
                     Return False

@@ -30,14 +30,38 @@ Public Class RoomTests
                           f.txtSend.Text = vbCrLf
                           f.btnSend.PerformClick()
                           Assert.Null(peer.Receive("PublicMessage", 1))
-                          f.txtSend.Text = "hello" & vbCrLf
+                          f.txtSend.Text = "héllo" & vbCrLf
                           f.btnSend.PerformClick()
-                          Assert.Equal("hello", peer.Receive("PublicMessage").GetElementsByTagName("Message")(0).InnerText)
-                          Assert.True(ChatShows(f, "<alice> hello"))
+                          Assert.Equal("héllo", peer.Receive("PublicMessage").GetElementsByTagName("Message")(0).InnerText)
+                          Assert.True(ChatShows(f, "<alice> héllo"))
                           Assert.Equal("", f.txtSend.Text)
                           peer.Send(f.lblMyPort.Text, "PublicMessage", , "hi there")
                           Assert.True(ChatShows(f, "<bob> hi there"))
+                          peer.Send(f.lblMyPort.Text, "PublicMessage", , "café &amp;lt;3 &lt;b&gt;")  ' typed: café &lt;3 <b>
+                          Assert.True(ChatShows(f, "<bob> café &lt;3 <b>"))
                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PublicMessagesGoOutWhilePeersCheckIn()
+        ' Their packets change the people list on pool threads while Send goes through it.
+        Dim peers As List(Of Peer) = Enumerable.Range(1, 30).Select(Function(i) New Peer("p" & i)).ToList()
+        Try
+            Run(SettingsXml(Server.UdpPort, FreePort(), "alice", room:="Crowd"),
+                Sub(f)
+                    peers.ForEach(Sub(p) p.Send(Server.UdpPort, "JoinRoom", "RoomName=""Crowd"""))
+                    f.tsbLogon.PerformClick()
+                    Assert.True(WaitFor(Function() f.lstPeople.Items.Count = 31))
+                    For n As Integer = 1 To 100
+                        peers.ForEach(Sub(p) p.Send(f.lblMyPort.Text, "Ping", "Status=""Active"""))
+                        f.txtSend.Text = "hello"
+                        f.btnSend.PerformClick()
+                        peers.ForEach(Sub(p) Assert.NotNull(p.Receive("Pong")))
+                    Next
+                End Sub)
+        Finally
+            peers.ForEach(Sub(p) p.Dispose())
+        End Try
     End Sub
 
     <Fact>
@@ -141,8 +165,8 @@ Public Class RoomTests
                             chat.txtSend.Text = "psst"
                             chat.btnSend.PerformClick()
                             Assert.Equal("psst", peer.Receive("PrivateMessage").GetElementsByTagName("Message")(0).InnerText)
-                            peer.Send(f.lblMyPort.Text, "PrivateMessage", , "hi alice")
-                            Assert.True(WaitFor(Function() chat.txtChat.Text = "<alice> psst" & vbCrLf & "<bob> hi alice" & vbCrLf))
+                            peer.Send(f.lblMyPort.Text, "PrivateMessage", , "hi &amp; &lt;alice&gt;")
+                            Assert.True(WaitFor(Function() chat.txtChat.Text = "<alice> psst" & vbCrLf & "<bob> hi & <alice>" & vbCrLf))
                             chat.Close()
                             peer.Send(f.lblMyPort.Text, "PrivateMessage", , "gone?")
                             Assert.True(WaitFor(Function() Application.OpenForms.OfType(Of PrivateChat)().Any(Function(c) c.txtChat.Text.Contains("<bob> gone?"))))

@@ -19,6 +19,16 @@ Public Class StartTests
                 Assert.EndsWith(" / 127.0.0.1", f.lblMyIP.Text)
                 Assert.Empty(Messages)
             End Sub)
+        ' Offline, or the address service unreachable: the start goes on with the error default.
+        Dim service As String = My.Settings.MyGetUri
+        My.Settings("MyGetUri") = "http://127.0.0.1:" & FreePort() & "/xml"
+        Dim shown As String = Nothing
+        Try
+            Run(SettingsXml(Server.UdpPort, port, "alice"), Sub(f) shown = f.lblMyIP.Text)
+        Finally
+            My.Settings("MyGetUri") = service
+        End Try
+        Assert.EndsWith(" / Error", shown)
     End Sub
 
     <Fact>

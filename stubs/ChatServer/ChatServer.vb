@@ -48,7 +48,7 @@ Module ChatServer
                 Continue Do  ' an earlier answer found no one listening
             End Try
             Try
-                Handle(Encoding.ASCII.GetString(data), from.Address.ToString())
+                Handle(Encoding.UTF8.GetString(data), from.Address.ToString())
             Catch ex As Exception
                 Console.WriteLine("ChatServer: bad packet from " & from.ToString() & ": " & ex.Message)
             End Try
@@ -130,7 +130,7 @@ Module ChatServer
     End Function
 
     Private Sub Send(ByVal ip As String, ByVal port As String, ByVal body As String)
-        Dim bytes As Byte() = Encoding.ASCII.GetBytes("<?xml version=""1.0""?><ValbeRenChatPacket>" & body & "</ValbeRenChatPacket>")
+        Dim bytes As Byte() = Encoding.UTF8.GetBytes("<?xml version=""1.0""?><ValbeRenChatPacket>" & body & "</ValbeRenChatPacket>")
         Udp.Send(bytes, bytes.Length, ip, CInt(port))
     End Sub
 
