@@ -57,6 +57,9 @@ Friend Module Program
                         ' Message boxes the steps set off are read and closed before the program ends.
                         Pump(0.3)
                         WaitFor(Function() Not Application.OpenForms.Cast(Of Form)().Any(Function(x) x.GetType().Name = "MessageBoxForm"), 5)
+                        ' Logged off first, so that its own LeaveRoom comes back while the window is there: boxes shown
+                        ' on pool threads for a closed window can deadlock Mono's X11 driver with this thread.
+                        If main.tsbLogon.Text = "Logoff" Then main.tsbLogon.PerformClick() : WaitFor(Function() Not InRoom(main), 5)
                         ' The program's process would end here with all its windows; in the test they are closed.
                         For Each other As Form In Application.OpenForms.Cast(Of Form)().ToList()
                             If other IsNot main AndAlso Not other.InvokeRequired Then other.Close()
@@ -71,14 +74,13 @@ Friend Module Program
                 For Each other As Form In Application.OpenForms.Cast(Of Form)().ToList()
                     other.Dispose()  ' the next test must not find them
                 Next
-                ' A real process would end here with all it still has in flight. In the test that work goes on:
-                ' its own LeaveRoom comes back to the closed window, waits on this thread and then shows message
-                ' boxes on others. So this thread pumps until the program has left its room and the thread pool
-                ' has been as idle as before the start for a while, closing such boxes unread.
-                Dim room As FieldInfo = GetType(Form1).GetField("alRoomUser", BindingFlags.NonPublic Or BindingFlags.Instance)
+                ' A real process would end here with all it still has in flight. In the test that work goes on: when
+                ' the program ended itself in a room, its own LeaveRoom comes back to the closed window, waits on this
+                ' thread and then shows message boxes on others. So this thread pumps until the program has left its
+                ' room and the thread pool has been as idle as before the start for a while, closing such boxes unread.
                 Dim deadline As Date = Now.AddSeconds(30)
                 Dim quiet As Date = Now
-                Do While Now < deadline AndAlso (Now < quiet.AddSeconds(0.3) OrElse CType(room.GetValue(main), ArrayList).ToArray().Any(Function(ru) ru.UID = MyUID))
+                Do While Now < deadline AndAlso (Now < quiet.AddSeconds(0.3) OrElse InRoom(main))
                     If Busy() > idle Then quiet = Now
                     For Each other As Form In Application.OpenForms.Cast(Of Form)().ToList()
                         If Not Seen.Contains(other) Then Seen.Add(other) : other.BeginInvoke(New MethodInvoker(AddressOf other.Close))
@@ -104,6 +106,12 @@ Friend Module Program
         GC.WaitForPendingFinalizers()
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
+
+    ''' <summary>Whether the program still counts itself among the people in its room.</summary>
+    Private Function InRoom(ByVal main As Form1) As Boolean
+        Dim room As FieldInfo = GetType(Form1).GetField("alRoomUser", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Return CType(room.GetValue(main), ArrayList).ToArray().Any(Function(ru) ru.UID = MyUID)
+    End Function
 
     ''' <summary>Thread-pool threads at work.</summary>
     Private Function Busy() As Integer
