@@ -51,7 +51,7 @@ Partial Class Form1
         Me.txtChat = New System.Windows.Forms.RichTextBox()
         Me.ToolStrip1 = New System.Windows.Forms.ToolStrip()
         Me.tsbLogon = New System.Windows.Forms.ToolStripButton()
-        Me.tsgAFK = New System.Windows.Forms.ToolStripButton()
+        Me.tsbAFK = New System.Windows.Forms.ToolStripButton()
         Me.tsbCreateChatRoom = New System.Windows.Forms.ToolStripButton()
         Me.tsbJoinChatRoom = New System.Windows.Forms.ToolStripButton()
         Me.tsbViewScrollback = New System.Windows.Forms.ToolStripButton()
@@ -288,7 +288,7 @@ Partial Class Form1
         '
         'ToolStrip1
         '
-        Me.ToolStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsbLogon, Me.tsgAFK, Me.tsbCreateChatRoom, Me.tsbJoinChatRoom, Me.tsbViewScrollback})
+        Me.ToolStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsbLogon, Me.tsbAFK, Me.tsbCreateChatRoom, Me.tsbJoinChatRoom, Me.tsbViewScrollback})
         Me.ToolStrip1.Location = New System.Drawing.Point(0, 24)
         Me.ToolStrip1.Name = "ToolStrip1"
         Me.ToolStrip1.Size = New System.Drawing.Size(808, 25)
@@ -304,15 +304,15 @@ Partial Class Form1
         Me.tsbLogon.Size = New System.Drawing.Size(40, 22)
         Me.tsbLogon.Text = "Logon"
         '
-        'tsgAFK
+        'tsbAFK
         '
-        Me.tsgAFK.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
-        Me.tsgAFK.Image = CType(resources.GetObject("tsgAFK.Image"), System.Drawing.Image)
-        Me.tsgAFK.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.tsgAFK.Name = "tsgAFK"
-        Me.tsgAFK.Size = New System.Drawing.Size(38, 22)
-        Me.tsgAFK.Text = "Away"
-        Me.tsgAFK.ToolTipText = "Away From Keyboard"
+        Me.tsbAFK.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
+        Me.tsbAFK.Image = CType(resources.GetObject("tsbAFK.Image"), System.Drawing.Image)
+        Me.tsbAFK.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.tsbAFK.Name = "tsbAFK"
+        Me.tsbAFK.Size = New System.Drawing.Size(38, 22)
+        Me.tsbAFK.Text = "Away"
+        Me.tsbAFK.ToolTipText = "Away From Keyboard"
         '
         'tsbCreateChatRoom
         '
@@ -444,7 +444,7 @@ Partial Class Form1
     Friend WithEvents txtChat As System.Windows.Forms.RichTextBox
     Friend WithEvents ToolStrip1 As System.Windows.Forms.ToolStrip
     Friend WithEvents tsbLogon As System.Windows.Forms.ToolStripButton
-    Friend WithEvents tsgAFK As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbAFK As System.Windows.Forms.ToolStripButton
     Friend WithEvents tsbViewScrollback As System.Windows.Forms.ToolStripButton
     Friend WithEvents tsbCreateChatRoom As System.Windows.Forms.ToolStripButton
     Friend WithEvents tsbJoinChatRoom As System.Windows.Forms.ToolStripButton

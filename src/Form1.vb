@@ -288,7 +288,7 @@ Public Class Form1
         cl.BeginReceive(AddressOf RcvCallback, s)  'Continue to get more data.
     End Sub
     Private Function GetStatus() As String
-        If tsgAFK.Text = "Away" Then Return ("Active")
+        If tsbAFK.Text = "Away" Then Return ("Active")
         Return ("Away")
     End Function
     Private Sub ProcessIncoming(ByVal state As Object)
@@ -393,7 +393,7 @@ Public Class Form1
                             End If
                             EvtToChatWindow(ru, "has entered the room.")
                             'Send AFK message to new user if AFK.
-                            If tsgAFK.Text = "Back" Then QueueMessage(CreatePacket(PacketType.AFK, AFKMsg, ""), ru.IP, ru.Port)
+                            If tsbAFK.Text = "Back" Then QueueMessage(CreatePacket(PacketType.AFK, AFKMsg, ""), ru.IP, ru.Port)
                             UpdateLastCheckin(ru)
                         Case "LeaveRoom"
                             .MoveToAttribute("UID")
@@ -658,15 +658,15 @@ Public Class Form1
         SendToClients(CreatePacket(PacketType.PublicMessage, v, ""))
         txtSend.Clear()
     End Sub
-    Private Sub tsgAFK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsgAFK.Click
-        If tsgAFK.Text = "Away" Then
+    Private Sub tsbAFK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbAFK.Click
+        If tsbAFK.Text = "Away" Then
             AFKMsg = InputBox("Enter an Away Message to show to the other users.", , AFKMsg)
             If AFKMsg = "" Then Exit Sub
             SendToAll(CreatePacket(PacketType.AFK, AFKMsg, ""))
-            tsgAFK.Text = "Back"
+            tsbAFK.Text = "Back"
         Else
             SendToAll(CreatePacket(PacketType.BAK, "", ""))
-            tsgAFK.Text = "Away"
+            tsbAFK.Text = "Away"
         End If
     End Sub
     Private Sub tsbCreateChatRoom_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbCreateChatRoom.Click
@@ -711,7 +711,7 @@ Public Class Form1
                 MsgBox("Error in EnableControls: " & vbCrLf & vbCrLf & ex.Message, MsgBoxStyle.Critical)
             End Try
         Else
-            tsgAFK.Enabled = Online
+            tsbAFK.Enabled = Online
             tsbCreateChatRoom.Enabled = Online
             tsbJoinChatRoom.Enabled = Online
             If Online Then

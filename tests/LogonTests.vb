@@ -37,7 +37,7 @@ Public Class LogonTests
                     Enter(f, Server, peer, "Hall")
                     Assert.True(ChatShows(f, "*** Login Status: Successful"))
                     Assert.True(ChatShows(f, "Welcome to the ValbeRen chat server."))
-                    Assert.True(f.tsgAFK.Enabled AndAlso f.tsbCreateChatRoom.Enabled AndAlso f.tsbJoinChatRoom.Enabled)
+                    Assert.True(f.tsbAFK.Enabled AndAlso f.tsbCreateChatRoom.Enabled AndAlso f.tsbJoinChatRoom.Enabled)
                     Assert.True(WaitFor(Function() f.lblTimeOnline.Text.StartsWith("0 Days, 0 Hrs, 0 Mins, ")))
                     f.tsbLogon.PerformClick()
                     Assert.NotNull(peer.Receive("LeaveRoom"))
