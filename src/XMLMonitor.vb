@@ -14,13 +14,13 @@ Public Class XMLMonitor
 
     'Declarations
     Public Delegate Sub ToXMLWindowDelegate(ByVal msg As String)
-    Dim ChatDelegate As New ToXMLWindowDelegate(AddressOf ToXMLWindow)
+    Dim XMLDelegate As New ToXMLWindowDelegate(AddressOf ToXMLWindow)
 
     Public Sub New()
         InitializeComponent()
     End Sub
 
-    Private Sub IncomingXMLMonitor_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub XMLMonitor_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         'Remove the close button
         DisableFormCloseButton(Me)
@@ -37,7 +37,7 @@ Public Class XMLMonitor
     Public Sub DisplayXML(ByVal msg As String)
 
         'Appends a timestamp and the incoming message
-        ToXMLWindow("" & vbCrLf & _
+        ToXMLWindow(vbCrLf & _
                     "*** (" & Now().ToShortTimeString() & ") ***" & vbCrLf & _
                     msg)
     End Sub
@@ -49,11 +49,11 @@ Public Class XMLMonitor
         If msg = "" Then Exit Sub
 
         If txtXML.InvokeRequired Then
-            Dim ChatObject(0) As Object
-            ChatObject(0) = msg
+            Dim XMLObject(0) As Object
+            XMLObject(0) = msg
             Try
                 'Call this function again from the correct thread
-                txtXML.Invoke(ChatDelegate, ChatObject)
+                txtXML.Invoke(XMLDelegate, XMLObject)
             Catch ex As Exception
                 MsgBox("Error in ToXMLWindow:" & vbCrLf & vbCrLf & _
                         ex.Message, MsgBoxStyle.Critical)
@@ -87,7 +87,7 @@ Public Class XMLMonitor
         EnableMenuItem(hMenu, SC_CLOSE, MF_ENABLED)
     End Sub
 
-    Private Sub IncomingXMLMonitor_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
+    Private Sub XMLMonitor_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
 
         DisableFormCloseButton(Me)
     End Sub
