@@ -63,14 +63,14 @@ Public Class PrivateChat
         Dim stringReader As New StringReader(rcvd.Msg)
         Dim reader As New XmlTextReader(stringReader)
 
-        Dim tmpBool As Boolean
+        Dim keepgoing As Boolean
 
         With reader
             .WhitespaceHandling = WhitespaceHandling.None
             .DtdProcessing = DtdProcessing.Ignore
 
-            tmpBool = .Read
-            While tmpBool
+            keepgoing = .Read
+            While keepgoing
                 If .IsStartElement() Then
                     Select Case .Name
                         Case "PrivateMessage"
@@ -85,16 +85,16 @@ Public Class PrivateChat
 
                             ' Reads to the end of the document, so if several Message elements
                             ' appear the last one wins, and the outer loop then ends.
-                            While tmpBool
+                            While keepgoing
                                 If .IsStartElement And .Name = "Message" Then
                                     Msg = .ReadString
                                 End If
-                                tmpBool = .Read
+                                keepgoing = .Read
                             End While
                     End Select ' name
                 End If ' start element
-                tmpBool = .Read
-            End While ' tmpbool
+                keepgoing = .Read
+            End While ' keepgoing
 
             .Close()
         End With ' with reader 
@@ -147,11 +147,11 @@ Public Class PrivateChat
         ' Formats a room msg for the chat window
 
         Dim s As String = ""
-        Dim tmeStr As String = Now.ToShortTimeString
+        Dim ts As String = Now.ToShortTimeString
 
         ' With both options on a line looks like "(hh:mm) <UID:Nick> text"; with both off, "<Nick>
         ' text". The time follows the current culture.
-        If MessageTimestampsOn = True Then s = "(" & tmeStr & ") "
+        If MessageTimestampsOn = True Then s = "(" & ts & ") "
 
         If ShowUserIDs = True Then
             s &= "<" & rmUsr.UID & ":" & rmUsr.Nick & "> "
