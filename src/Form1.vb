@@ -214,7 +214,7 @@ Public Class Form1
         Dim XMLwriter = New System.Xml.XmlTextWriter(".\LorveRenConfig.xml", Nothing)
         With XMLwriter
             .Indentation = 4
-            .IndentChar = Chr(32)
+            .IndentChar = " "c
             .Formatting = Xml.Formatting.Indented
             .WriteStartDocument()
             .WriteComment("ValbeRen Chat Client Configuration.")
@@ -236,9 +236,8 @@ Public Class Form1
     End Sub
     Private Function GetMyInetIP() As String  'Public IP (through NAT)
         Dim nodeVal As String = ""
-        Dim MyGetUri As String = My.Settings.MyGetUri
         Try
-            Dim MyWebRequest As System.Net.HttpWebRequest = CType(System.Net.HttpWebRequest.Create(MyGetUri), System.Net.HttpWebRequest)
+            Dim MyWebRequest As System.Net.HttpWebRequest = CType(System.Net.HttpWebRequest.Create(My.Settings.MyGetUri), System.Net.HttpWebRequest)
             Dim WebResponse As System.Net.HttpWebResponse = CType(MyWebRequest.GetResponse(), System.Net.HttpWebResponse)
             Dim XMLreader As New Xml.XmlTextReader(WebResponse.GetResponseStream())
             With XMLreader
@@ -610,10 +609,8 @@ Public Class Form1
         End If
     End Sub
     Private Function GetListViewItem(ByVal key As String) As ListViewItem
-        Dim lvi As System.Windows.Forms.ListViewItem
         If lstPeople.Items.IndexOfKey(key) >= 0 Then
-            lvi = lstPeople.Items.Item(lstPeople.Items.IndexOfKey(key))
-            GetListViewItem = lvi
+            GetListViewItem = lstPeople.Items.Item(lstPeople.Items.IndexOfKey(key))
         Else
             GetListViewItem = Nothing
         End If
@@ -698,8 +695,7 @@ Public Class Form1
         End If
     End Sub
     Private Sub itmTstSvrConn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles itmTstSvrConn.Click
-        Dim PingPacket As String = CreatePacket(PacketType.Ping, "", "")
-        QueueMessage(PingPacket, ServerIP, ServerPort)
+        QueueMessage(CreatePacket(PacketType.Ping, "", ""), ServerIP, ServerPort)
     End Sub
     Private Sub EnableControls(ByVal Online As Boolean)
         If ToolStrip1.InvokeRequired Then

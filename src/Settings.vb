@@ -81,13 +81,12 @@ Public Class Settings
             .WhitespaceHandling = WhitespaceHandling.None
             .XmlResolver = Nothing
             ' now loop through the file and find everything I've just put in there
-            Dim recno As Boolean = .Read
-            While recno
+            Dim keepgoing As Boolean = .Read
+            While keepgoing
                 ' we want the items with a start element
                 If .IsStartElement Then
-                    Dim item As String = .Name
                     ' look for a given name
-                    Select Case item
+                    Select Case .Name
                         ' server settings
                         Case "ServerIP"
                             Me.txtServerAddress.Text = .ReadInnerXml
@@ -107,10 +106,10 @@ Public Class Settings
                         Case "RoomName"
                             Me.txtFavRoom.Text = .ReadInnerXml
                         Case Else
-                            recno = .Read
+                            keepgoing = .Read
                     End Select
                 Else
-                    recno = .Read
+                    keepgoing = .Read
                 End If
             End While
             .Close()

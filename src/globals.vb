@@ -80,18 +80,18 @@ Module globals
     End Structure
 
 
-    Public CrLf As Char() = {ChrW(13), ChrW(10)}
+    Public CrLf As Char() = {ControlChars.Cr, ControlChars.Lf}
 
     Public Sub QueueMessage(ByVal msg As String, ByVal IP As String, ByVal Port As String)
 
         'Add a user-defined element to a ThreadPool queue, to have the background thread do the real work.
-        Dim casted As MsgPacket
+        Dim packet As MsgPacket
 
-        casted.Msg = msg
-        casted.IP = IP
-        casted.Port = Port
+        packet.Msg = msg
+        packet.IP = IP
+        packet.Port = Port
 
-        Threading.ThreadPool.QueueUserWorkItem(AddressOf SendMessage, casted)
+        Threading.ThreadPool.QueueUserWorkItem(AddressOf SendMessage, packet)
     End Sub
 
     Private Sub SendMessage(ByVal obj As Object)
@@ -99,16 +99,15 @@ Module globals
         'This runs from the background thread pool
 
         'Cast the object that's passed back as the type that was originally queued
-        Dim myObj As MsgPacket = CType(obj, MsgPacket)
+        Dim packet As MsgPacket = CType(obj, MsgPacket)
 
         Dim MyUDPClient As New UdpClient()
 
 
-        Dim SendBytes As [Byte]() = System.Text.Encoding.UTF8.GetBytes(myObj.Msg)
-        Dim ByteLength As Integer = SendBytes.Length
+        Dim SendBytes As [Byte]() = System.Text.Encoding.UTF8.GetBytes(packet.Msg)
 
         Try
-            MyUDPClient.Send(SendBytes, ByteLength, myObj.IP, CType(myObj.Port, Integer))
+            MyUDPClient.Send(SendBytes, SendBytes.Length, packet.IP, CType(packet.Port, Integer))
         Finally
             MyUDPClient.Close()
         End Try
@@ -161,7 +160,7 @@ Module globals
         Dim xmlWriter As XmlTextWriter = New XmlTextWriter(strWriter)
 
         With xmlWriter
-            .IndentChar = ChrW(Keys.Space)
+            .IndentChar = " "c
             .Indentation = 4
             .Formatting = Formatting.Indented
 
