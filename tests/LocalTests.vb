@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Reflection
 
-''' <summary>The jobs on the client's own side: scrollback, transcript, font and options, links, exit.</summary>
+''' <summary>What the client does on its own side: scrollback, transcript, font and options, links, exit.</summary>
 Public Class LocalTests
     Implements IClassFixture(Of StandIn)
 

@@ -1,4 +1,4 @@
-''' <summary>The jobs that talk to the chat server: test connection, logon and logoff, rooms.</summary>
+''' <summary>What talks to the chat server: test connection, logon and logoff, rooms.</summary>
 Public Class LogonTests
     Implements IClassFixture(Of StandIn)
 
